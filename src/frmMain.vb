@@ -701,7 +701,7 @@ ErrorHandler:
                                         ' frame that is offsets 1 to 5. The received CRC is high
                                         ' byte first.
                                         iCRC16 = GNetPlusCRC16(Me.m_bRxBuffer, 1, Me.m_iRxBufferCount - 3, CRC_PRESET)
-                                        If iCRC16 = Me.m_bRxBuffer(Me.m_iRxBufferCount - 2) * &H100S + Me.m_bRxBuffer(Me.m_iRxBufferCount - 1) Then
+                                        If iCRC16 = Me.m_bRxBuffer(Me.m_iRxBufferCount - 2) * &H100 + Me.m_bRxBuffer(Me.m_iRxBufferCount - 1) Then
                                             ' Frames with function UHF_EVN are unsolicited events
                                             ' and are raised on their own, so an event arriving
                                             ' during a Query never completes that Query.
