@@ -101,7 +101,7 @@ Friend Class frmMain
         If Len(szShowHeader) <> 4 Then
             szShowHeader = Microsoft.VisualBasic.Left(szShowHeader & "    ", 4)
         End If
-        szEmptyLine = Space(57)
+        szEmptyLine = Space(DUMP_LINE_MAX_BYTES * 4)
         szBuf = szEmptyLine
         szText = Space(DUMP_LINE_MAX_BYTES)
         If bBuffer Is Nothing Then
@@ -156,7 +156,7 @@ Friend Class frmMain
                         szDump = Space(6) & szBuf
                     End If
                 End If
-                Mid(szBuf, 1, 57) = szEmptyLine
+                Mid(szBuf, 1, DUMP_LINE_MAX_BYTES * 4) = szEmptyLine
                 iNotEmptyBytes = 0
             End If
         Next
@@ -290,7 +290,7 @@ ErrorHandler:
     Public Function BytesToHex(ByVal bBuffer() As Byte) As String
         Return BitConverter.ToString(bBuffer).Replace("-", "")
     End Function
-    Private Sub cboPort_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cboPort_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboPort.SelectedIndexChanged
         If SerialPort1.IsOpen Then
             btnClose.PerformClick()
         End If
@@ -873,7 +873,7 @@ ErrorHandler:
                                     iType = iType - &H100S
                                 End If
                                 ' Bytes &H01 &H02 &H03 give &H010203.
-                                iDate = (bBuffer(3) << 16) Or (bBuffer(4) << 8) Or bBuffer(5)
+                                iDate = (CInt(bBuffer(3)) << 16) Or (CInt(bBuffer(4)) << 8) Or bBuffer(5)
                                 iRemoveTagRet = -1
                                 If iYear > 0 Then
                                     ' The UID length is clamped to the bytes present. The result
