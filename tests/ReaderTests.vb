@@ -12,7 +12,7 @@ Public Class ReaderTests
     Public Sub VersionAtWrongSpeedFails()
         Dim oForm As frmMain = ShowForm()
         oForm.cboPort.SelectedItem = "COM1"
-        oForm.cboSettings.SelectedItem = oForm.cboSettings.Items.Cast(Of Object).First(Function(o) o.ToString() = "9600")
+        oForm.cboSettings.SelectedIndex = 3
         oForm.btnOpen.PerformClick()
         oForm.btnGetVersion.PerformClick()
         Assert.EndsWith("Port Open OK" & vbNewLine & "Get Version Fail" & vbNewLine, oForm.txtView2.Text)
