@@ -1501,6 +1501,8 @@ ErrorHandler:
         Catch ex As Exception
             szTemp = "SendCMD - " & ex.ToString
         End Try
+        ' After a timeout, cancel or error, the next STX text is an event again, not this reply.
+        Me.m_bIsSendGNetCmd = False
         Return szResult
     End Function
     Private Sub txtView_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtView.MouseDoubleClick, txtMonitor.MouseDoubleClick, txtView2.DoubleClick
