@@ -796,9 +796,14 @@ ErrorHandler:
                                 Me.m_oMe.BeginInvoke(Me.m_oOnGNetEventDelegate, New Object() {"" & Chr(ESC)})
                             ElseIf Me.m_bRxBuffer(0) = NUL Then
                                 If Me.m_bCrLfPackageBuffer Is Nothing OrElse Environment.TickCount - Me.m_iCrLfBufferTicks > 50 OrElse _
-                                Me.m_iCrLfPackageBufferLen > Me.m_bCrLfPackageBuffer.Length Then
+                                Me.m_iCrLfPackageBufferLen >= Me.m_bCrLfPackageBuffer.Length Then
+                                    ' Bytes collected before a gap of over 50 ms are dropped.
+                                    If Environment.TickCount - Me.m_iCrLfBufferTicks > 50 Then
+                                        Me.m_iCrLfPackageBufferLen = 0
+                                    End If
                                     ReDim Preserve Me.m_bCrLfPackageBuffer(0 To Me.m_iCrLfPackageBufferLen + 16)
                                 End If
+                                Me.m_iCrLfBufferTicks = Environment.TickCount
                                 Me.m_bCrLfPackageBuffer(Me.m_iCrLfPackageBufferLen) = bBuffer(iIndex)
                                 Me.m_iCrLfPackageBufferLen = Me.m_iCrLfPackageBufferLen + 1
                                 If bBuffer(iIndex) = LF Then
