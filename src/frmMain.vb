@@ -319,8 +319,8 @@ ErrorHandler:
     ''' focused control, and space and control keys are not handled here.
     ''' </summary>
     Private Sub frmMain_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
-        Dim tmpInt32 As Integer = Asc(e.KeyChar)
-        If tmpInt32 = 13 OrElse tmpInt32 = 10 Then
+        Dim iKeyAscii As Integer = Asc(e.KeyChar)
+        If iKeyAscii = CR OrElse iKeyAscii = LF Then
             Try
                 If Not m_szTagID Is Nothing Then
                     OnNewTag(NewTagSourceConstantas.Keybaord, m_szTagID)
@@ -331,8 +331,8 @@ ErrorHandler:
                 TimerOnTagID.Enabled = False
             End Try
             e.Handled = True
-        ElseIf tmpInt32 > &H20S Then
-            Select Case tmpInt32
+        ElseIf iKeyAscii > &H20S Then
+            Select Case iKeyAscii
                 Case 48 To 57
                 Case 65 To 70
                 Case 97 To 102
@@ -1098,7 +1098,7 @@ ErrorHandler:
                 bBuffer(2) = bFunction
                 bBuffer(3) = CByte(iParamLen)
                 If iParamLen > 0 Then
-                    Array.Copy(bParam, 0, bBuffer, 4, iParamLen)
+                    Array.Copy(bParam, 0, bBuffer, GNETPLUS_DATA, iParamLen)
                 End If
 
                 ' The CRC covers address, function, length and parameters (iBufferLen - 3 bytes
@@ -1474,7 +1474,7 @@ ErrorHandler:
                     Else
                         szCmdTx = szCMD
                     End If
-                    bBuffer = System.Text.Encoding.Default.GetBytes(Chr(&H2S) & szCmdTx & vbCr)
+                    bBuffer = System.Text.Encoding.Default.GetBytes(Chr(STX) & szCmdTx & vbCr)
                     Me.m_szGNetResult = Nothing
                     ' This is set before Write so OnDataReceived treats the next STX text as this
                     ' reply and not as an event.
