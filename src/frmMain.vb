@@ -497,23 +497,23 @@ ErrorHandler:
         Me.Dispose()
     End Sub
     ''' <summary>
-    ''' Binary version query, function 1. bReplay is sized to one element so Query sees a Byte array
+    ''' Binary version query, function 1. bReply is sized to one element so Query sees a Byte array
     ''' and returns all the reply data. A trailing zero byte is dropped, and empty data counts as
     ''' failure.
     ''' </summary>
     Public Function GetVersion(ByRef szVersion As String) As Boolean
         Dim bResult As Boolean = False
-        Dim bReplay() As Byte
+        Dim bReply() As Byte
         Dim iCount As Integer
-        ReDim bReplay(0 To 0)
-        If Query(&H1S, bReplay, Nothing, -1, 1500) Then
-            iCount = BytesSize(bReplay)
+        ReDim bReply(0 To 0)
+        If Query(&H1S, bReply, Nothing, -1, 1500) Then
+            iCount = BytesSize(bReply)
             If iCount > 0 Then
-                If bReplay(iCount - 1) = 0 Then
+                If bReply(iCount - 1) = 0 Then
                     iCount = iCount - 1
                 End If
                 If iCount > 0 Then
-                    szVersion = System.Text.Encoding.Default.GetString(bReplay, 0, iCount)
+                    szVersion = System.Text.Encoding.Default.GetString(bReply, 0, iCount)
                     bResult = True
                 End If
             End If
@@ -1021,12 +1021,12 @@ ErrorHandler:
 #Region "Query"
     ''' <summary>
     ''' Sends one GNetPlus command and waits for the reply. It returns True only when a valid reply
-    ''' with function ACK arrives. vParam and vReplay are read by the type the caller passes: Byte
+    ''' with function ACK arrives. vParam and vReply are read by the type the caller passes: Byte
     ''' array, Byte, Short or Integer. Any other parameter type sends no data. If another Query is
     ''' still waiting, it returns False at once without sending.
     ''' </summary>
     Public Function Query(ByVal bFunction As Byte, _
-    Optional ByRef vReplay As Object = Nothing, _
+    Optional ByRef vReply As Object = Nothing, _
     Optional ByVal vParam As Object = Nothing, _
     Optional ByVal iMachineID As Integer = -1, _
     Optional ByVal dwTimeout As Integer = 1500) As Boolean
@@ -1035,18 +1035,11 @@ ErrorHandler:
         Dim bBuffer() As Byte = Nothing
         Dim bParam() As Byte = Nothing
         Dim iCount As Integer
-        Dim iLength As Integer
         Dim iCRC16 As Integer
         Dim iIndex As Integer
-        Dim iTickCount As Integer
-        Dim iPOST_BAT As Integer 'dealing for handheld
-        Dim iDATE_EVENT As Integer 'dealing for handheld
-        Dim bTempReplay() As Byte
-        Dim iInt16 As Integer
+        Dim iValue As Integer
         Dim iParamLen As Integer
         Dim iBufferLen As Integer
-        Dim szName As String
-        Dim szValue As String
         ' m_iBusy is nonzero while a command or port scan runs, and frmMain_FormClosing refuses to
         ' close during that time.
         m_iBusy = m_iBusy + 1S
@@ -1063,18 +1056,18 @@ ErrorHandler:
                             ReDim bParam(0 To 0)
                             bParam(0) = CByte(vParam)
                         Case VariantType.Short
-                            iInt16 = CShort(vParam)
+                            iValue = CShort(vParam)
                             ReDim bParam(0 To 1)
                             For iIndex = 0 To 1
-                                bParam(1 - iIndex) = CByte(iInt16 And &HFFS)
-                                iInt16 = CInt(Int(iInt16 / &H100S))
+                                bParam(1 - iIndex) = CByte(iValue And &HFFS)
+                                iValue = CInt(Int(iValue / &H100S))
                             Next iIndex
                         Case VariantType.Integer
-                            iInt16 = CInt(vParam)
+                            iValue = CInt(vParam)
                             ReDim bParam(0 To 3)
                             For iIndex = 0 To 3
-                                bParam(3 - iIndex) = CByte(iInt16 And &HFFS)
-                                iInt16 = CInt(Int(iInt16 / &H100S))
+                                bParam(3 - iIndex) = CByte(iValue And &HFFS)
+                                iValue = CInt(Int(iValue / &H100S))
                             Next iIndex
                     End Select
                 End If
@@ -1085,18 +1078,18 @@ ErrorHandler:
                 iBufferLen = GNETPLUS_DATA + 2 + iParamLen
                 ReDim bBuffer(0 To iBufferLen - 1)
 
-                bBuffer(0) = SOH
+                bBuffer(GNETPLUS_HEADER) = SOH
 
                 ' An ID from 0 to 255 addresses that reader. Anything else, such as the default
                 ' -1, reuses m_bCurrentMachineID, which each ACK reply updates.
                 Select Case iMachineID
                     Case 0 To 255
-                        bBuffer(1) = CByte(iMachineID)
+                        bBuffer(GNETPLUS_ADDRESS) = CByte(iMachineID)
                     Case Else
-                        bBuffer(1) = Me.m_bCurrentMachineID
+                        bBuffer(GNETPLUS_ADDRESS) = Me.m_bCurrentMachineID
                 End Select
-                bBuffer(2) = bFunction
-                bBuffer(3) = CByte(iParamLen)
+                bBuffer(GNETPLUS_FUNCTION) = bFunction
+                bBuffer(GNETPLUS_LENGTH) = CByte(iParamLen)
                 If iParamLen > 0 Then
                     Array.Copy(bParam, 0, bBuffer, GNETPLUS_DATA, iParamLen)
                 End If
@@ -1119,7 +1112,6 @@ ErrorHandler:
                         ' Clearing the flag after Write loses no reply, because replies are parsed
                         ' only when DoEvents below runs OnDataReceived.
                         Me.m_bIsGetPackage = False
-                        ReDim bTempReplay(0 To 15)
                         m_iRxTickCount = System.Environment.TickCount
                         ' The timeout counts from the last received chunk, not from the send,
                         ' because OnDataReceived refreshes m_iRxTickCount. The Cancel button ends
@@ -1137,30 +1129,30 @@ ErrorHandler:
                                 m_bCurrentMachineID = Me.m_bPackageBuffer(GNETPLUS_ADDRESS)
                                 bResult = True
                             End If
-                            ' Reply data is decoded by the type of vReplay. A Byte array gets a
+                            ' Reply data is decoded by the type of vReply. A Byte array gets a
                             ' copy of all data bytes and a Byte gets the first data byte. A Short
                             ' takes up to 2 leading bytes and an Integer up to 4, both big-endian,
                             ' so data &H01 &H02 read as a Short gives &H0102. Data from a non-ACK
                             ' reply is decoded too, but is then reset below.
                             If Me.m_bPackageBuffer(GNETPLUS_LENGTH) > 0 Then
-                                Select Case VarType(vReplay)
+                                Select Case VarType(vReply)
                                     Case VariantType.Array Or VariantType.Byte
                                         ReDim bBuffer(0 To Me.m_bPackageBuffer(GNETPLUS_LENGTH) - 1)
                                         Array.Copy(Me.m_bPackageBuffer, GNETPLUS_DATA, bBuffer, 0, CInt(Me.m_bPackageBuffer(GNETPLUS_LENGTH)))
-                                        vReplay = VB6.CopyArray(bBuffer)
+                                        vReply = VB6.CopyArray(bBuffer)
                                     Case VariantType.Byte
-                                        vReplay = CByte(Me.m_bPackageBuffer(GNETPLUS_DATA))
+                                        vReply = Me.m_bPackageBuffer(GNETPLUS_DATA)
                                     Case VariantType.Short
                                         iCount = CInt(Me.m_bPackageBuffer(GNETPLUS_LENGTH))
                                         If iCount > 0 Then
                                             If iCount > 2 Then
                                                 iCount = 2
                                             End If
-                                            iInt16 = 0
+                                            iValue = 0
                                             For iIndex = GNETPLUS_DATA To GNETPLUS_DATA + iCount - 1
-                                                iInt16 = iInt16 * &H100S + CInt(Me.m_bPackageBuffer(iIndex))
+                                                iValue = iValue * &H100S + CInt(Me.m_bPackageBuffer(iIndex))
                                             Next iIndex
-                                            vReplay = CShort(iInt16)
+                                            vReply = CShort(iValue)
                                         End If
                                     Case VariantType.Integer
                                         iCount = CInt(Me.m_bPackageBuffer(GNETPLUS_LENGTH))
@@ -1168,31 +1160,31 @@ ErrorHandler:
                                             If iCount > 4 Then
                                                 iCount = 4
                                             End If
-                                            iInt16 = 0
+                                            iValue = 0
                                             For iIndex = GNETPLUS_DATA To GNETPLUS_DATA + iCount - 1
-                                                iInt16 = iInt16 * &H100S + CInt(Me.m_bPackageBuffer(iIndex))
+                                                iValue = iValue * &H100S + CInt(Me.m_bPackageBuffer(iIndex))
                                             Next iIndex
-                                            vReplay = CInt(iInt16)
+                                            vReply = iValue
                                         End If
                                 End Select
                             End If
                         Else
-                            'Replay timeout(DataReceived or Receive buffer not ready]
+                            'Reply timeout (DataReceived or Receive buffer not ready)
                         End If
                     End If
                 End With
-                ' On failure vReplay is reset by its type, to Nothing for an array and zero
+                ' On failure vReply is reset by its type, to Nothing for an array and zero
                 ' otherwise, so a failed call leaves no reply data in it.
                 If Not bResult Then
-                    Select Case VarType(vReplay)
+                    Select Case VarType(vReply)
                         Case VariantType.Array Or VariantType.Byte
-                            vReplay = Nothing
+                            vReply = Nothing
                         Case VariantType.Byte
-                            vReplay = CByte(0)
+                            vReply = CByte(0)
                         Case VariantType.Short
-                            vReplay = CShort(0)
+                            vReply = CShort(0)
                         Case VariantType.Integer
-                            vReplay = CInt(0)
+                            vReply = CInt(0)
                     End Select
                 End If
             Catch ex As Exception
