@@ -536,8 +536,6 @@ ErrorHandler:
     End Function
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Function HexToBytes(ByVal szHex As String) As Byte()
-        Dim iIndex As Integer
-        Dim iResult As Integer
         Dim bResult() As Byte = Nothing
         Dim iLen As Integer
         Dim iBinaryLen As Integer
@@ -849,7 +847,7 @@ ErrorHandler:
     ''' </summary>
     Private Sub OnGNetPlusEvent(ByVal iAddress As Integer, ByVal iEvent As GNetPlusEventConstants, ByVal bBuffer() As Byte)
         Dim iCount As Integer
-        Dim iYear As Integer
+        Dim iUIDLen As Integer
         Dim iDate As Integer
         Dim bUID() As Byte
         Dim iRemoveTagRet As Integer
@@ -859,58 +857,52 @@ ErrorHandler:
             If iCount > 0 Then
                 Select Case bBuffer(0)
                     Case &H49S, &H52S
-                        ' iYear here holds the UID length. An event of 7 bytes or fewer, or one
-                        ' with a UID length of 0, is dropped.
+                        ' An event of 7 bytes or fewer, or one with a UID length of 0, is dropped.
                         If bBuffer.Length > 7 Then
-                            iYear = bBuffer(6)
+                            iUIDLen = bBuffer(6)
                         End If
-                        If iYear > 0 Then
+                        If iUIDLen > 0 Then
                             Dim iId As Integer
                             Dim iType As Integer
-                            Dim iData As Integer
-                            Dim fData As Integer
-                            If True Then
-                                bUID = Nothing
-                                iId = bBuffer(1)
-                                iType = bBuffer(2)
-                                ' The type is a signed byte, so &HFE becomes -2.
-                                If iType > &H7FS Then
-                                    iType = iType - &H100S
-                                End If
-                                ' Bytes &H01 &H02 &H03 give &H010203.
-                                iDate = (CInt(bBuffer(3)) << 16) Or (CInt(bBuffer(4)) << 8) Or bBuffer(5)
-                                iRemoveTagRet = -1
-                                If iYear > 0 Then
-                                    ' The UID length is clamped to the bytes present. The result
-                                    ' byte after the UID stays -1 when absent.
-                                    If 7 + iYear > bBuffer.Length Then
-                                        iYear = bBuffer.Length - 7
-                                    End If
-                                    ReDim bUID(0 To iYear - 1)
-                                    Array.Copy(bBuffer, 7, bUID, 0, iYear)
-                                End If
-                                If 7 + iYear < bBuffer.Length Then
-                                    iRemoveTagRet = bBuffer(7 + iYear)
-                                End If
-                                oTagInfo = New TagInfo(iAddress, iId, iType, iDate, BytesToHex(bUID), iRemoveTagRet)
-                                Try
-                                    If bBuffer(0) = &H49S Then
-                                        OnNewTag(oTagInfo)
-                                    Else
-                                        OnRemoveTag(oTagInfo)
-                                    End If
-                                Catch ex As Exception
-
-                                End Try
-                                oTagInfo = Nothing
+                            bUID = Nothing
+                            iId = bBuffer(1)
+                            iType = bBuffer(2)
+                            ' The type is a signed byte, so &HFE becomes -2.
+                            If iType > &H7FS Then
+                                iType = iType - &H100S
                             End If
+                            ' Bytes &H01 &H02 &H03 give &H010203.
+                            iDate = (CInt(bBuffer(3)) << 16) Or (CInt(bBuffer(4)) << 8) Or bBuffer(5)
+                            iRemoveTagRet = -1
+                            If iUIDLen > 0 Then
+                                ' The UID length is clamped to the bytes present. The result
+                                ' byte after the UID stays -1 when absent.
+                                If 7 + iUIDLen > bBuffer.Length Then
+                                    iUIDLen = bBuffer.Length - 7
+                                End If
+                                ReDim bUID(0 To iUIDLen - 1)
+                                Array.Copy(bBuffer, 7, bUID, 0, iUIDLen)
+                            End If
+                            If 7 + iUIDLen < bBuffer.Length Then
+                                iRemoveTagRet = bBuffer(7 + iUIDLen)
+                            End If
+                            oTagInfo = New TagInfo(iAddress, iId, iType, iDate, BytesToHex(bUID), iRemoveTagRet)
+                            Try
+                                If bBuffer(0) = &H49S Then
+                                    OnNewTag(oTagInfo)
+                                Else
+                                    OnRemoveTag(oTagInfo)
+                                End If
+                            Catch ex As Exception
+
+                            End Try
+                            oTagInfo = Nothing
                         End If
                     Case &H53S
                         ' A sensor event is exactly 3 bytes, and byte 1 is shown.
                         If iCount = 3 Then
                             Try
-                                iYear = bBuffer(1)
-                                ShowMsg("OnSersorEvent " & CStr(iYear))
+                                ShowMsg("OnSersorEvent " & CStr(bBuffer(1)))
                             Catch ex As Exception
 
                             End Try
@@ -958,14 +950,13 @@ ErrorHandler:
     Private Sub OnADEvent(ByVal iAddress As Integer, ByVal bBuffer() As Byte)
         Dim iDataLen As Integer
         Dim bArr() As Byte
-        Dim i As Integer
         Dim szByteData As String
         Dim bUID() As Byte
         Try
             iDataLen = bBuffer(1)
             If iDataLen = &HFF Then
                 ShowMsg("ADEvent: End Of Package")
-            ElseIf iDataLen = UHF_EVN Then
+            ElseIf iDataLen = &H11 Then
                 ReDim bArr(0 To iDataLen - 2)
                 Array.Copy(bBuffer, 3, bArr, 0, iDataLen - 1)
                 For n As Integer = 0 To 15
@@ -983,8 +974,8 @@ ErrorHandler:
                 ShowMsg("ADEvent: Block " & Format(bBuffer(2), "00") & ": " & _
                 BitConverter.ToString(bBuffer, 3, iDataLen - 1).Replace("-", "") & ": " & szByteData)
             ElseIf iDataLen > 2 Then
-                Dim StrCommand As Byte = bBuffer(2)
-                If StrCommand = &H30S Then
+                Dim bCommand As Byte = bBuffer(2)
+                If bCommand = &H30S Then
                     ReDim bUID(0 To iDataLen - 2)
                     Array.Copy(bBuffer, 3, bUID, 0, iDataLen - 1)
                     Array.Reverse(bUID)
@@ -1447,12 +1438,8 @@ ErrorHandler:
     Public Function SendGNetCmd(ByVal szCMD As String, Optional ByVal bTxChkSum As Boolean = False, Optional ByVal bRxChkSum As Boolean = False, Optional ByVal iCMDTimeout As Integer = 3000) As String
         Dim bBuffer() As Byte
         Dim iTickCount As Integer
-        Dim iBytesToRead As Integer
-        Dim bIsRecvStxOK As Boolean
         Dim szCmdTx As String
-        Dim szTemp As String
         Dim szResult As String = Nothing
-        bIsRecvStxOK = False
         m_bIsGNetTimeout = False
         Try
             With Me.SerialPort1
@@ -1474,10 +1461,7 @@ ErrorHandler:
                     .Write(bBuffer, 0, bBuffer.Length)
                     DumpBuffer(bBuffer, "PC  ")
                     iTickCount = System.Environment.TickCount
-                    iBytesToRead = .BytesToRead
-                    szCmdTx = vbNullString
                     Me.m_bIsGNetTimeout = True
-                    bIsRecvStxOK = False
                     Do
                         If Not Me.m_bIsSendGNetCmd Then
                             Me.m_bIsGNetTimeout = False
@@ -1496,7 +1480,7 @@ ErrorHandler:
                 End If
             End With
         Catch ex As Exception
-            szTemp = "SendCMD - " & ex.ToString
+
         End Try
         ' After a timeout, cancel or error, the next STX text is an event again, not this reply.
         Me.m_bIsSendGNetCmd = False
